@@ -1,5 +1,3 @@
-Imports Xunit
-
 ''' <summary>
 ''' One test a job of ShowBudget1.aspx, through the running page and the sample rows of db/sample.sql
 ''' (work year Y; department D01 unless a test says otherwise).

@@ -1,7 +1,3 @@
-Imports System.Net
-Imports System.Net.Http
-Imports System.Text.RegularExpressions
-
 ''' <summary>
 ''' Drives ShowBudget1.aspx (at PAGE_URL) as a browser does: a GET, then POSTs back with the form's
 ''' hidden fields, text boxes, checked boxes and selected list values.

@@ -1,5 +1,3 @@
-Imports Xunit
-
 ''' <summary>
 ''' The rules the jobs rest on, each through the running page and the sample rows.
 ''' </summary>

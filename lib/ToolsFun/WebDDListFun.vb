@@ -1,5 +1,3 @@
-Imports System.Web.UI.WebControls
-
 Public Class WebDDListFun
 
     ''' <summary>

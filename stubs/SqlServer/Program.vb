@@ -3,14 +3,6 @@
 ' sp_executesql) and hands every statement on to PostgreSQL through Npgsql, after translating the few
 ' T-SQL forms the project's SQL uses. Settings (environment): TDS_PORT (1433), PG_HOST (127.0.0.1) and
 ' PG_PORT (5432); the database, user and password are the ones the client logs in with.
-Imports System.Globalization
-Imports System.IO
-Imports System.Net
-Imports System.Net.Sockets
-Imports System.Text
-Imports System.Text.RegularExpressions
-Imports System.Threading
-Imports Npgsql
 
 Module Program
 
