@@ -18,8 +18,7 @@ Namespace LSBAct.DAT
                                               Optional ByVal JoinCodeFlag As String = "") As DataTable
             Dim pm As New ParameterCollection
             pm.Add("@Year", Year)
-            pm.Add("@Flag", JoinCodeFlag & "")
-            Return GetDbTable("SELECT " & If(JoinCodeFlag <> "", "LTRIM(STR(codCodeVer))+@Flag+", "") & "bgsBgtSourceCode AS Code, bgsBgtSourceName AS Name " &
+            Return GetDbTable("SELECT " & VerPrefix(pm, "codCodeVer", JoinCodeFlag) & "bgsBgtSourceCode AS Code, bgsBgtSourceName AS Name " &
                               "FROM codBgtSource WHERE codCodeVer=@Year ORDER BY bgsBgtSourceCode", pm)
         End Function
 
@@ -52,8 +51,7 @@ Namespace LSBAct.DAT
             If SelectField <> Nothing AndAlso Not SelectField.StartsWith(",") Then
                 SqlStr = "SELECT " & SelectField
             Else
-                pm.Add("@Flag", JoinCodeFlag & "")
-                SqlStr = "SELECT DISTINCT " & If(JoinCodeFlag <> "", "LTRIM(STR(A.codCodeVer))+@Flag+", "") &
+                SqlStr = "SELECT DISTINCT " & VerPrefix(pm, "A.codCodeVer", JoinCodeFlag) &
                     "A.oulOutlayCode AS Code, A.oulOutlayName AS Name" & SelectField
             End If
             SqlStr &= " FROM codOutlayCode A JOIN bgtBudget B ON B.bgtOutlayYear=A.codCodeVer AND B.bgtOutlayCode=A.oulOutlayCode" &

@@ -13,6 +13,16 @@ Friend Module DatFun
     End Function
 
     ''' <summary>
+    ''' The start of a Code column that puts the code version VerField and JoinCodeFlag (a parameter of
+    ''' pm) in front of the code, as in "115:A01"; empty without JoinCodeFlag.
+    ''' </summary>
+    Function VerPrefix(ByVal pm As ParameterCollection, ByVal VerField As String, ByVal JoinCodeFlag As String) As String
+        If JoinCodeFlag = "" Then Return ""
+        pm("@Flag") = JoinCodeFlag
+        Return "LTRIM(STR(" & VerField & "))+@Flag+"
+    End Function
+
+    ''' <summary>
     ''' Adds " AND " &amp; Condition to WhereStr, with {0} standing for a new parameter of pm that
     ''' holds Value (and Suffix after it). An empty Value, or an Integer 0, adds nothing.
     ''' </summary>

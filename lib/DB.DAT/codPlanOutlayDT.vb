@@ -16,8 +16,7 @@ Namespace DbSum.DAT
                                                 ByVal GetFlag As Integer, ByVal Arg11 As Boolean, ByVal JoinCodeFlag As String,
                                                 ByVal Conn As SqlConnection) As DataTable
             Dim pm As New ParameterCollection, SqlStr As String, WhereStr As String = ""
-            pm.Add("@Flag", JoinCodeFlag & "")
-            SqlStr = "SELECT DISTINCT " & If(JoinCodeFlag <> "", "LTRIM(STR(A.codCodeVer))+@Flag+", "") &
+            SqlStr = "SELECT DISTINCT " & VerPrefix(pm, "A.codCodeVer", JoinCodeFlag) &
                 "A.plnPlanCode as Code,A.plnPlanCode +' '+'('+Convert(varchar(3) ,A.codCodeVer)+'年度)'+A.plnPlanName as Name" &
                 " FROM bgtBudget W JOIN codPlanCode A ON W.bgtOutlayYear=A.codCodeVer AND W.bgtPlanCode Like A.plnPlanCode+'%'"
             AddFilter(WhereStr, pm, "A.plnLevel >={0}", atoi(LevelStr))

@@ -7,13 +7,14 @@ Public Class WebDDListFun
     ''' </summary>
     Public Shared Sub SetItems(ByVal List As ListControl, ByVal DT As DataTable, ByVal FirstText As String,
                                ByVal FirstValue As String, ByVal KeepSelected As Boolean, ByVal ShowCode As Boolean)
-        Dim OldValue As String = List.SelectedValue
+        Dim OldValue As String = List.SelectedValue, Idx As Integer
         List.Items.Clear()
         If FirstText IsNot Nothing Then AddItem(List.Items, FirstValue & "", FirstText)
         For Each Row As DataRow In DT.Rows
             AddItem(List.Items, Row(0) & "", If(ShowCode, Row(0) & " " & Row(1), Row(1) & ""))
         Next
-        If KeepSelected AndAlso FindIdx(List.Items, OldValue) >= 0 Then List.SelectedIndex = FindIdx(List.Items, OldValue)
+        Idx = FindIdx(List.Items, OldValue)
+        If KeepSelected AndAlso Idx >= 0 Then List.SelectedIndex = Idx
     End Sub
 
     ''' <summary>
