@@ -29,10 +29,17 @@ Friend Module DatFun
     Sub AddFilter(ByRef WhereStr As String, ByVal pm As ParameterCollection, ByVal Condition As String,
                   ByVal Value As Object, Optional ByVal Suffix As String = "")
         If Value & "" = "" OrElse Value.Equals(0) Then Return
-        Dim Name As String = "@P" & pm.Count
-        pm.Add(Name, If(Suffix = "", Value, Value & Suffix))
-        WhereStr &= " AND " & String.Format(Condition, Name)
+        WhereStr &= " AND " & String.Format(Condition, NewParam(pm, If(Suffix = "", Value, Value & Suffix)))
     End Sub
+
+    ''' <summary>
+    ''' Adds Value to pm under a new name, and returns the name.
+    ''' </summary>
+    Function NewParam(ByVal pm As ParameterCollection, ByVal Value As Object) As String
+        Dim Name As String = "@P" & pm.Count
+        pm.Add(Name, Value)
+        Return Name
+    End Function
 
     ''' <summary>
     ''' The WHERE clause over the budget rows (alias B) of work year Year, with each filter that is

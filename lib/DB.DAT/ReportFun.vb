@@ -56,12 +56,7 @@ Namespace LSBAct.DAT
             AddFilter(WhereStr, pm, "W.acvOutlayCode LIKE {0}", CodePart(Oul), "%")
             AddFilter(WhereStr, pm, "M.acmDate<={0}", StrToDate(DateStr, 31))
             If TypeStr <> "" Then
-                Dim Names As New List(Of String)
-                For Each Status As String In TypeStr.Split(","c)
-                    Names.Add("@P" & pm.Count)
-                    pm.Add(Names(Names.Count - 1), Status.Trim())
-                Next
-                WhereStr &= " AND M.acmStatus IN (" & String.Join(",", Names) & ")"
+                WhereStr &= " AND M.acmStatus IN (" & String.Join(",", TypeStr.Split(","c).Select(Function(Status) NewParam(pm, Status.Trim()))) & ")"
             End If
             SqlStr = "SELECT IsNull(SUM(W.acvPayMoney),0) AS 實支數, IsNull(SUM(W.acvTempMoney),0) AS 暫付數, IsNull(SUM(W.acvSignMoney),0) AS 會簽數," &
                 " IsNull(SUM(W.acvAwardMoney),0) AS 決標未執行數, IsNull(SUM(W.acvSurplusMoney),0) AS 標餘款, IsNull(SUM(W.acvReturnMoney),0) AS 繳回款" &
