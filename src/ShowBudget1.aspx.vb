@@ -289,20 +289,32 @@ Partial Class ShowBudget1
         AAmount = Val(GrugDT.Rows(0).Item("預備金或追加減預算金額") & "") - Val(GrugDT.Rows(0).Item("凍結數") & "") -
                 Val(GrugDT.Rows(0).Item("節約數") & "") - Val(GrugDT.Rows(0).Item("刪減數") & "")
         Val_2.InnerText = Format_Number(Val(AAmount & ""), 0)
-        ' Per_2, Per_3, Per_15 and Per_4 are shares of 原預算. The cells from Per_5 on are shares of
-        ' totalMoney.
-        Per_2.InnerText = Format_Number(Val(AAmount & "") / Val(GrugDT.Rows(0).Item("原預算") & "") * 100,
-                                      -2)
+        ' Per_2, Per_3, Per_15 and Per_4 are shares of 原預算, and 0 when 原預算 is 0. The cells from
+        ' Per_5 on are shares of totalMoney.
+        If Val(GrugDT.Rows(0).Item("原預算") & "") <> 0 Then
+            Per_2.InnerText = Format_Number(Val(AAmount & "") / Val(GrugDT.Rows(0).Item("原預算") & "") * 100,
+                                          -2)
+        Else
+            Per_2.InnerText = 0
+        End If
 
         '預算流入/流出
         Val_3.InnerText = Format_Number(Val(GrugDT.Rows(0).Item("流入流出金額") & "") - Val(GrugDT.Rows(0).Item("勻支金額") & ""), 0)
-        Per_3.InnerText = Format_Number(Val(GrugDT.Rows(0).Item("流入流出金額") & "") / Val(GrugDT.Rows(0).Item("原預算") & "") * 100,
-                                      -2)
+        If Val(GrugDT.Rows(0).Item("原預算") & "") <> 0 Then
+            Per_3.InnerText = Format_Number(Val(GrugDT.Rows(0).Item("流入流出金額") & "") / Val(GrugDT.Rows(0).Item("原預算") & "") * 100,
+                                          -2)
+        Else
+            Per_3.InnerText = 0
+        End If
 
         '勻支金額
         Val_15.InnerText = Format_Number(Val(GrugDT.Rows(0).Item("勻支金額") & ""), 0)
-        Per_15.InnerText = Format_Number(Val(GrugDT.Rows(0).Item("勻支金額") & "") / Val(GrugDT.Rows(0).Item("原預算") & "") * 100,
-                                       -2)
+        If Val(GrugDT.Rows(0).Item("原預算") & "") <> 0 Then
+            Per_15.InnerText = Format_Number(Val(GrugDT.Rows(0).Item("勻支金額") & "") / Val(GrugDT.Rows(0).Item("原預算") & "") * 100,
+                                           -2)
+        Else
+            Per_15.InnerText = 0
+        End If
 
         '分配數 - 已分配預算
         If Val(ArgeeDT.Rows(0).Item("分配數") & "") = 0 Then
@@ -311,7 +323,7 @@ Partial Class ShowBudget1
             Val_4.InnerText = Format_Number(Val(ArgeeDT.Rows(0).Item("分配數") & ""), 0)
         End If
 
-        If totalMoney > 0 Then
+        If totalMoney > 0 AndAlso Val(GrugDT.Rows(0).Item("原預算") & "") <> 0 Then
             Per_4.InnerText = Format_Number(Val(ArgeeDT.Rows(0).Item("分配數") & "") / Val(GrugDT.Rows(0).Item("原預算") & "") * 100, -2)
         Else
             Per_4.InnerText = 0
@@ -380,7 +392,7 @@ Partial Class ShowBudget1
             Val_10.Style("BACKGROUND-COLOR") = "red"
             If Not AAmount = 0 Then
                 Table1.BorderColor = "#00ffff"
-                Table1.Attributes("title") = Table1.Attributes("title") & " 可動支餘額為負數!!"
+                Table1.Attributes("title") = " 可動支餘額為負數!!"
             End If
         Else
             Val_10.Style("BACKGROUND-COLOR") = "transparent"
@@ -753,7 +765,8 @@ Partial Class ShowBudget1
 
 
         End If
-        DfulYear = (intDefYear + 1911) & "/" & Date.Today.Month & "/" & Date.Today.Day
+        DfulYear = (intDefYear + 1911) & "/" & Date.Today.Month & "/" &
+        IIf(Date.Today.Day > DateTime.DaysInMonth(intDefYear + 1911, Date.Today.Month), DateTime.DaysInMonth(intDefYear + 1911, Date.Today.Month), Date.Today.Day)
 
         Dim PValue As String, PCode As String
         If DDLPlanName.SelectedValue <> "" Then
