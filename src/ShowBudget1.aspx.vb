@@ -22,7 +22,7 @@ Partial Class ShowBudget1
     ''' back from the dropdowns, because the page fields do not survive between requests.
     ''' </summary>
     Protected Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
-        Dim DfulYear As String
+        Dim DefDateStr As String
 
         strMenuID = IIf(Request.QueryString("menuid") = "", "", Request.QueryString("menuid"))
         ' Response.End stops the request here when the menu id is not accepted.
@@ -33,7 +33,7 @@ Partial Class ShowBudget1
         strModFlag = IIf(Request.QueryString("mod") = "", "", Request.QueryString("mod"))
         ' intDefYear is counted 1911 below the calendar year. The day is clamped to that year's
         ' month length, so on 2024/2/29 with intDefYear 112 this gives 2023/2/28.
-        DfulYear = (intDefYear + 1911) & "/" & Date.Today.Month & "/" &
+        DefDateStr = (intDefYear + 1911) & "/" & Date.Today.Month & "/" &
         IIf(Date.Today.Day > DateTime.DaysInMonth(intDefYear + 1911, Date.Today.Month), DateTime.DaysInMonth(intDefYear + 1911, Date.Today.Month), Date.Today.Day)
         If Not IsPostBack Then
             strWorkDep = IIf(Request.QueryString("myWorkDep") = "", "", Request.QueryString("myWorkDep"))
@@ -61,18 +61,18 @@ Partial Class ShowBudget1
             End If
 
             '設定 DropDownList
-            SetItems(DDLTeamName, GetTeamDT(, , , DfulYear), "......", Nothing, False, True)
+            SetItems(DDLTeamName, GetTeamDT(, , , DefDateStr), "......", Nothing, False, True)
             ' With mod 2 or 3 every department is offered and a change posts back. Otherwise only
             ' the requested department, or the session default, is listed.
             If strModFlag = "2" OrElse strModFlag = "3" Then
-                SetItems(DDLBgtDep, GetDepDT(, , , DfulYear), "......", Nothing, False, True)
+                SetItems(DDLBgtDep, GetDepDT(, , , DefDateStr), "......", Nothing, False, True)
                 DDLBgtDep.AutoPostBack = True
             Else
-                SetItems(DDLBgtDep, GetDepDT(, IIf((strBgtDep & "") = "", strDefDepNo, strBgtDep), , DfulYear), Nothing, Nothing, False, True)
+                SetItems(DDLBgtDep, GetDepDT(, IIf((strBgtDep & "") = "", strDefDepNo, strBgtDep), , DefDateStr), Nothing, Nothing, False, True)
                 DDLBgtDep.AutoPostBack = False
             End If
             '付出單位
-            SetItems(DDLWorkDep, GetDepDT(, , , DfulYear), "......", Nothing, False, True)
+            SetItems(DDLWorkDep, GetDepDT(, , , DefDateStr), "......", Nothing, False, True)
             '設定用途別
             SetItems(DDLAccKind, GetAccKindDT(), "......", Nothing, False, True)
 
@@ -83,9 +83,9 @@ Partial Class ShowBudget1
             DDLPlanName.Items.Add(New ListItem("<選擇其他計畫或用途科目>", strPlanCode + "%"))
             '科目來源
             SetItems(DDLBgtSource, GetBgtSourceDT(, intDefYear, , , 1, , ":"), "......", Nothing, False, True)
-            SetItems(DDLBizName, GetDepBizDT(, strOulYear, , DDLBgtDep.SelectedValue, DfulYear), "......", Nothing, False, True) '事務名稱
+            SetItems(DDLBizName, GetDepBizDT(, strOulYear, , DDLBgtDep.SelectedValue, DefDateStr), "......", Nothing, False, True) '事務名稱
             SetItems(DDLOulName, GetDepPlanOutlayDT(" DISTINCT  LTRIM(STR(A.codCodeVer))+':'+A.oulOutlayCode as Code, " +
-                  "A.oulOutlayCode+ '   '+ A.oulOutlayName as Name ", strOulYear, DDLBgtDep.SelectedValue, strPlanCode, strOulCode, DfulYear,
+                  "A.oulOutlayCode+ '   '+ A.oulOutlayName as Name ", strOulYear, DDLBgtDep.SelectedValue, strPlanCode, strOulCode, DefDateStr,
                   Nothing, ":", True, 2, Nothing, Nothing, True), "......", Nothing, False, False) '用途科目
             ' DDLOulName values have the form "codeVer:outlayCode", so a bare code gets the year
             ' put in front before matching.
@@ -132,12 +132,12 @@ Partial Class ShowBudget1
     ''' totals. It then fills every Val_ and Per_ cell.
     ''' </summary>
     Function ShowData()
-        Dim totalMoney As Double, GrugDT As DataTable,
+        Dim totalMoney As Double, BgtDT As DataTable,
             AAmount As Double, EAmount As Double,
             LastMonth As Integer, OulYear As Integer = 0, PlanCode As String = "", OulCode As String = "", BizCode As String = ""
         Dim ConnX As SqlConnection, pTable As DataTable, SqlStr As String, TypeStr As String, OulStr() As String, FieldStr As String
-        Dim dateStr As String, ArgeeDT As DataTable
-        Dim FullCodeStr As String
+        Dim dateStr As String, AllocDT As DataTable
+        Dim TempTableStr As String
 
         ' Plan, outlay and business item are read in this order, and each overwrites OulYear, so
         ' the business item's year is the one used.
@@ -187,7 +187,7 @@ Partial Class ShowBudget1
             LastMonth = Date.Today.Month
         End If
 
-        GrugDT = GetBudgetDT(TBEDate.Text, Nothing, -1, -1, atoi(intDefYear),
+        BgtDT = GetBudgetDT(TBEDate.Text, Nothing, -1, -1, atoi(intDefYear),
                              IIf(DDLTeamName.SelectedValue = "", Nothing, DDLTeamName.SelectedValue),
                              atoi(OulYear),
                              DDLBgtSource.SelectedValue, DDLAccKind.SelectedValue,
@@ -200,7 +200,7 @@ Partial Class ShowBudget1
         FieldStr = "    IsNull(SUM(CASE WHEN ISNULL(bgtKind,'0') NOT IN ('1','2') THEN bgtmMoney ELSE 0 END) ,0) AS 分配數  
 "
 
-        ArgeeDT = GetBudgetDT(TBEDate.Text, Nothing, LastMonth, -1, atoi(intDefYear),
+        AllocDT = GetBudgetDT(TBEDate.Text, Nothing, LastMonth, -1, atoi(intDefYear),
                               IIf(DDLTeamName.SelectedValue = "", Nothing, DDLTeamName.SelectedValue),
                               atoi(OulYear),
                               DDLBgtSource.SelectedValue, DDLAccKind.SelectedValue,
@@ -254,30 +254,30 @@ Partial Class ShowBudget1
         ' carries the current time down to the ten-millionth of a second to keep concurrent
         ' requests apart. At 2024-03-05 14:07:09.1234567 it becomes ##TO__123456709071405032024,
         ' which is 27 characters.
-        FullCodeStr = "##TO_" & Format(Date.Now, "_fffffffssmmHHddMMyyyy")
+        TempTableStr = "##TO_" & Format(Date.Now, "_fffffffssmmHHddMMyyyy")
         ' SQL Server caps temporary table names at 116 characters, so the name is cut there if the
         ' format ever grows.
-        FullCodeStr = Left(FullCodeStr, 116)
+        TempTableStr = Left(TempTableStr, 116)
         ' The select-into, the read and the drop go as one batch on ConnX, so the table is gone
         ' again before the connection closes. Only the middle SELECT returns rows, and its columns
         ' (實支數, 暫付數, 會簽數, 決標未執行數, 標餘款, 繳回款) are what pTable is read by below.
-        SqlStr = "SELECT * INTO " & FullCodeStr & " FROM (" & SqlStr & ") EV ;" &
-            vbCrLf & " Select * From " & FullCodeStr & " ;" &
-            vbCrLf & " Drop Table " & FullCodeStr & " ;" & vbCrLf
+        SqlStr = "SELECT * INTO " & TempTableStr & " FROM (" & SqlStr & ") EV ;" &
+            vbCrLf & " Select * From " & TempTableStr & " ;" &
+            vbCrLf & " Drop Table " & TempTableStr & " ;" & vbCrLf
         pTable = ToolsFun.MsDbFun.GetDbTable(SqlStr, pm, ConnX)
         ' Every query is done here, so the rest works on the three tables in memory.
         ToolsFun.MsDbFun.CloseConn(ConnX)
 
 
         '總預算
-        If GrugDT.Rows.Count > 0 Then
+        If BgtDT.Rows.Count > 0 Then
             ' Total budget is original plus added plus transfers, for example 1,000,000 + 200,000
             ' − 50,000 = 1,150,000. Frozen, saved and cut amounts are not taken out here.
-            totalMoney = Val(GrugDT.Rows(0).Item("原預算") & "") + Val(GrugDT.Rows(0).Item("預備金或追加減預算金額") & "") + Val(GrugDT.Rows(0).Item("流入流出金額") & "")
+            totalMoney = Val(BgtDT.Rows(0).Item("原預算") & "") + Val(BgtDT.Rows(0).Item("預備金或追加減預算金額") & "") + Val(BgtDT.Rows(0).Item("流入流出金額") & "")
         Else
             totalMoney = 0
         End If
-        Val_1.InnerText = Format_Number(Val(GrugDT.Rows(0).Item("原預算") & ""), 0)
+        Val_1.InnerText = Format_Number(Val(BgtDT.Rows(0).Item("原預算") & ""), 0)
         dateStr = StrToDate(TBEDate.Text, 31)
         If Not dateStr = Nothing Then
             Val_1.Attributes.Add("title", "統計日" & ":" & dateStr)
@@ -286,45 +286,45 @@ Partial Class ShowBudget1
         End If
 
         '補經費增加
-        AAmount = Val(GrugDT.Rows(0).Item("預備金或追加減預算金額") & "") - Val(GrugDT.Rows(0).Item("凍結數") & "") -
-                Val(GrugDT.Rows(0).Item("節約數") & "") - Val(GrugDT.Rows(0).Item("刪減數") & "")
+        AAmount = Val(BgtDT.Rows(0).Item("預備金或追加減預算金額") & "") - Val(BgtDT.Rows(0).Item("凍結數") & "") -
+                Val(BgtDT.Rows(0).Item("節約數") & "") - Val(BgtDT.Rows(0).Item("刪減數") & "")
         Val_2.InnerText = Format_Number(Val(AAmount & ""), 0)
         ' Per_2, Per_3, Per_15 and Per_4 are shares of 原預算, and 0 when 原預算 is 0. The cells from
         ' Per_5 on are shares of totalMoney.
-        If Val(GrugDT.Rows(0).Item("原預算") & "") <> 0 Then
-            Per_2.InnerText = Format_Number(Val(AAmount & "") / Val(GrugDT.Rows(0).Item("原預算") & "") * 100,
+        If Val(BgtDT.Rows(0).Item("原預算") & "") <> 0 Then
+            Per_2.InnerText = Format_Number(Val(AAmount & "") / Val(BgtDT.Rows(0).Item("原預算") & "") * 100,
                                           -2)
         Else
             Per_2.InnerText = 0
         End If
 
         '預算流入/流出
-        Val_3.InnerText = Format_Number(Val(GrugDT.Rows(0).Item("流入流出金額") & "") - Val(GrugDT.Rows(0).Item("勻支金額") & ""), 0)
-        If Val(GrugDT.Rows(0).Item("原預算") & "") <> 0 Then
-            Per_3.InnerText = Format_Number(Val(GrugDT.Rows(0).Item("流入流出金額") & "") / Val(GrugDT.Rows(0).Item("原預算") & "") * 100,
+        Val_3.InnerText = Format_Number(Val(BgtDT.Rows(0).Item("流入流出金額") & "") - Val(BgtDT.Rows(0).Item("勻支金額") & ""), 0)
+        If Val(BgtDT.Rows(0).Item("原預算") & "") <> 0 Then
+            Per_3.InnerText = Format_Number(Val(BgtDT.Rows(0).Item("流入流出金額") & "") / Val(BgtDT.Rows(0).Item("原預算") & "") * 100,
                                           -2)
         Else
             Per_3.InnerText = 0
         End If
 
         '勻支金額
-        Val_15.InnerText = Format_Number(Val(GrugDT.Rows(0).Item("勻支金額") & ""), 0)
-        If Val(GrugDT.Rows(0).Item("原預算") & "") <> 0 Then
-            Per_15.InnerText = Format_Number(Val(GrugDT.Rows(0).Item("勻支金額") & "") / Val(GrugDT.Rows(0).Item("原預算") & "") * 100,
+        Val_15.InnerText = Format_Number(Val(BgtDT.Rows(0).Item("勻支金額") & ""), 0)
+        If Val(BgtDT.Rows(0).Item("原預算") & "") <> 0 Then
+            Per_15.InnerText = Format_Number(Val(BgtDT.Rows(0).Item("勻支金額") & "") / Val(BgtDT.Rows(0).Item("原預算") & "") * 100,
                                            -2)
         Else
             Per_15.InnerText = 0
         End If
 
         '分配數 - 已分配預算
-        If Val(ArgeeDT.Rows(0).Item("分配數") & "") = 0 Then
+        If Val(AllocDT.Rows(0).Item("分配數") & "") = 0 Then
             Val_4.InnerText = ""
         Else
-            Val_4.InnerText = Format_Number(Val(ArgeeDT.Rows(0).Item("分配數") & ""), 0)
+            Val_4.InnerText = Format_Number(Val(AllocDT.Rows(0).Item("分配數") & ""), 0)
         End If
 
-        If totalMoney > 0 AndAlso Val(GrugDT.Rows(0).Item("原預算") & "") <> 0 Then
-            Per_4.InnerText = Format_Number(Val(ArgeeDT.Rows(0).Item("分配數") & "") / Val(GrugDT.Rows(0).Item("原預算") & "") * 100, -2)
+        If totalMoney > 0 AndAlso Val(BgtDT.Rows(0).Item("原預算") & "") <> 0 Then
+            Per_4.InnerText = Format_Number(Val(AllocDT.Rows(0).Item("分配數") & "") / Val(BgtDT.Rows(0).Item("原預算") & "") * 100, -2)
         Else
             Per_4.InnerText = 0
         End If
@@ -375,7 +375,7 @@ Partial Class ShowBudget1
 
         '可動支数
         AAmount = totalMoney - Val(pTable.Rows(0).Item("會簽數") & "") - Val(pTable.Rows(0).Item("標餘款") & "") -
-            Val(GrugDT.Rows(0).Item("凍結數") & "") - Val(GrugDT.Rows(0).Item("節約數") & "") - Val(GrugDT.Rows(0).Item("刪減數") & "")
+            Val(BgtDT.Rows(0).Item("凍結數") & "") - Val(BgtDT.Rows(0).Item("節約數") & "") - Val(BgtDT.Rows(0).Item("刪減數") & "")
 
         Val_10.InnerText = Format_Number(AAmount, 0)
 
@@ -435,7 +435,7 @@ Partial Class ShowBudget1
     Function ShowDataV1()
         ' Same cells as ShowData, but filled from one GetPayGroupDT call that also carries the
         ' budget and allocation figures.
-        Dim totalMoney As Double, GrugDT As DataTable,
+        Dim totalMoney As Double, BgtDT As DataTable,
             AAmount As Double, EAmount As Double,
             OulYear As Integer = 0, PlanCode As String = "", OulCode As String = "", BizCode As String = ""
         Dim dateStr As String
@@ -464,7 +464,7 @@ Partial Class ShowBudget1
             End If
         End If
 
-        GrugDT = DB.LSBAct.DAT.ReportFun.GetPayGroupDT(Nothing, TBEDate.Text, Nothing, atoi(intDefYear),
+        BgtDT = DB.LSBAct.DAT.ReportFun.GetPayGroupDT(Nothing, TBEDate.Text, Nothing, atoi(intDefYear),
                          IIf(DDLTeamName.SelectedValue = "", Nothing, DDLTeamName.SelectedValue),
                          atoi(OulYear),
                          DDLBgtSource.SelectedValue, DDLAccKind.SelectedValue,
@@ -481,9 +481,9 @@ Partial Class ShowBudget1
         ' 預算金額 holds three numbers separated by ";": original, added and transfers.
         ' "1000000;200000;-50000" sums to 1,150,000, and a value with fewer than three parts
         ' throws.
-        totalMoney = Val(GrugDT.Rows(0).Item("預算金額").Split(";")(0)) + Val(GrugDT.Rows(0).Item("預算金額").Split(";")(1)) + Val(GrugDT.Rows(0).Item("預算金額").Split(";")(2))
+        totalMoney = Val(BgtDT.Rows(0).Item("預算金額").Split(";")(0)) + Val(BgtDT.Rows(0).Item("預算金額").Split(";")(1)) + Val(BgtDT.Rows(0).Item("預算金額").Split(";")(2))
 
-        Val_1.InnerText = Format_Number(GrugDT.Rows(0).Item("預算金額").Split(";")(0), 0)
+        Val_1.InnerText = Format_Number(BgtDT.Rows(0).Item("預算金額").Split(";")(0), 0)
         dateStr = StrToDate(TBEDate.Text, 31)
         If Not dateStr = Nothing Then
             Val_1.Attributes.Add("title", "統計日" & ":" & dateStr)
@@ -491,41 +491,41 @@ Partial Class ShowBudget1
             Val_1.Attributes.Add("title", "統計最新資料")
         End If
 
-        Val_2.InnerText = Format_Number(GrugDT.Rows(0).Item("預算金額").Split(";")(1), 0)
-        Per_2.InnerText = Format_Number(GrugDT.Rows(0).Item("預算金額").Split(";")(1) / GrugDT.Rows(0).Item("預算金額").Split(";")(0) * 100, -2)
+        Val_2.InnerText = Format_Number(BgtDT.Rows(0).Item("預算金額").Split(";")(1), 0)
+        Per_2.InnerText = Format_Number(BgtDT.Rows(0).Item("預算金額").Split(";")(1) / BgtDT.Rows(0).Item("預算金額").Split(";")(0) * 100, -2)
 
         '預算流入/流出
-        Val_3.InnerText = Format_Number(GrugDT.Rows(0).Item("預算金額").Split(";")(2), 0)
-        Per_3.InnerText = Format_Number(GrugDT.Rows(0).Item("預算金額").Split(";")(2) / GrugDT.Rows(0).Item("預算金額").Split(";")(0) * 100, -2)
+        Val_3.InnerText = Format_Number(BgtDT.Rows(0).Item("預算金額").Split(";")(2), 0)
+        Per_3.InnerText = Format_Number(BgtDT.Rows(0).Item("預算金額").Split(";")(2) / BgtDT.Rows(0).Item("預算金額").Split(";")(0) * 100, -2)
 
         '分配数 - 已分配預算
-        If (GrugDT.Rows(0).Item("累計分配數") = 0) Then
+        If (BgtDT.Rows(0).Item("累計分配數") = 0) Then
             Val_4.InnerText = ""
         Else
-            Val_4.InnerText = Format_Number(GrugDT.Rows(0).Item("累計分配數"), 0)
+            Val_4.InnerText = Format_Number(BgtDT.Rows(0).Item("累計分配數"), 0)
         End If
         If totalMoney > 0 Then
-            Per_4.InnerText = Format_Number(GrugDT.Rows(0).Item("累計分配數") / GrugDT.Rows(0).Item("預算金額").Split(";")(0) * 100, -2)
+            Per_4.InnerText = Format_Number(BgtDT.Rows(0).Item("累計分配數") / BgtDT.Rows(0).Item("預算金額").Split(";")(0) * 100, -2)
         Else
             Per_4.InnerText = 0
         End If
 
-        Val_5.InnerText = Format_Number(GrugDT.Rows(0).Item("實支數"), 0)
+        Val_5.InnerText = Format_Number(BgtDT.Rows(0).Item("實支數"), 0)
         If totalMoney > 0 Then
-            Per_5.InnerText = Format_Number(GrugDT.Rows(0).Item("實支數") / totalMoney * 100, -2)
+            Per_5.InnerText = Format_Number(BgtDT.Rows(0).Item("實支數") / totalMoney * 100, -2)
         Else
             Per_5.InnerText = 0
         End If
         '暫付數
-        Val_6.InnerText = Format_Number(GrugDT.Rows(0).Item("暫付數"), 0)
+        Val_6.InnerText = Format_Number(BgtDT.Rows(0).Item("暫付數"), 0)
         If totalMoney > 0 Then
-            Per_6.InnerText = Format_Number(GrugDT.Rows(0).Item("暫付數") / totalMoney * 100, -2)
+            Per_6.InnerText = Format_Number(BgtDT.Rows(0).Item("暫付數") / totalMoney * 100, -2)
         Else
             Per_6.InnerText = 0
         End If
 
         '動支数
-        EAmount = Val(GrugDT.Rows(0).Item("會簽數") & "") - Val(GrugDT.Rows(0).Item("實支數") & "") - Val(GrugDT.Rows(0).Item("暫付數") & "")
+        EAmount = Val(BgtDT.Rows(0).Item("會簽數") & "") - Val(BgtDT.Rows(0).Item("實支數") & "") - Val(BgtDT.Rows(0).Item("暫付數") & "")
 
         Val_7.InnerText = Format_Number(EAmount, 0)
         If totalMoney > 0 Then
@@ -534,17 +534,17 @@ Partial Class ShowBudget1
             Per_7.InnerText = 0
         End If
 
-        Val_8.InnerText = Format_Number(GrugDT.Rows(0).Item("會簽數"), 0)
+        Val_8.InnerText = Format_Number(BgtDT.Rows(0).Item("會簽數"), 0)
         If totalMoney > 0 Then
-            Per_8.InnerText = Format_Number(GrugDT.Rows(0).Item("會簽數") / totalMoney * 100, -2)
+            Per_8.InnerText = Format_Number(BgtDT.Rows(0).Item("會簽數") / totalMoney * 100, -2)
         Else
             Per_8.InnerText = 0
         End If
 
         '實支進度
-        Dim totalMoney2 = Val(GrugDT.Rows(0).Item("預算金額").Split(";")(0)) + Val(GrugDT.Rows(0).Item("預算金額").Split(";")(1)) + Val(GrugDT.Rows(0).Item("預算金額").Split(";")(2))
+        Dim totalMoney2 = Val(BgtDT.Rows(0).Item("預算金額").Split(";")(0)) + Val(BgtDT.Rows(0).Item("預算金額").Split(";")(1)) + Val(BgtDT.Rows(0).Item("預算金額").Split(";")(2))
         If totalMoney2 > 0 Then
-            AAmount = (Val(GrugDT.Rows(0).Item("實支數") & "") + Val(GrugDT.Rows(0).Item("暫付數") & "") + Val(GrugDT.Rows(0).Item("決標未執行數") & "")) / totalMoney
+            AAmount = (Val(BgtDT.Rows(0).Item("實支數") & "") + Val(BgtDT.Rows(0).Item("暫付數") & "") + Val(BgtDT.Rows(0).Item("決標未執行數") & "")) / totalMoney
         Else
             AAmount = 0
         End If
@@ -552,7 +552,7 @@ Partial Class ShowBudget1
 
         ' This version takes only commitments and bid surplus off the total, not the frozen, saved
         ' or cut amounts.
-        AAmount = totalMoney - Val(GrugDT.Rows(0).Item("會簽數") & "") - Val(GrugDT.Rows(0).Item("標餘款") & "")
+        AAmount = totalMoney - Val(BgtDT.Rows(0).Item("會簽數") & "") - Val(BgtDT.Rows(0).Item("標餘款") & "")
         Val_10.InnerText = Format_Number(AAmount, 0)
 
         If totalMoney > 0 Then
@@ -574,23 +574,23 @@ Partial Class ShowBudget1
         End If
 
         '決標未執行數
-        Val_11.InnerText = Format_Number(Val(GrugDT.Rows(0).Item("決標未執行數") & ""), 0)
+        Val_11.InnerText = Format_Number(Val(BgtDT.Rows(0).Item("決標未執行數") & ""), 0)
         If totalMoney > 0 Then
-            Per_11.InnerText = Format_Number(Val(GrugDT.Rows(0).Item("決標未執行數") & "") / totalMoney * 100, -2)
+            Per_11.InnerText = Format_Number(Val(BgtDT.Rows(0).Item("決標未執行數") & "") / totalMoney * 100, -2)
         Else
             Per_11.InnerText = 0
         End If
 
-        Val_12.InnerText = Format_Number(Val(GrugDT.Rows(0).Item("標餘款") & ""), 0)
+        Val_12.InnerText = Format_Number(Val(BgtDT.Rows(0).Item("標餘款") & ""), 0)
         If totalMoney > 0 Then
-            Per_12.InnerText = Format_Number(Val(GrugDT.Rows(0).Item("標餘款") & "") / totalMoney * 100, -2)
+            Per_12.InnerText = Format_Number(Val(BgtDT.Rows(0).Item("標餘款") & "") / totalMoney * 100, -2)
         Else
             Per_12.InnerText = 0
         End If
 
-        Val_13.InnerText = Format_Number(Val(GrugDT.Rows(0).Item("繳回款") & ""), 0)
+        Val_13.InnerText = Format_Number(Val(BgtDT.Rows(0).Item("繳回款") & ""), 0)
         If totalMoney > 0 Then
-            Per_13.InnerText = Format_Number(Val(GrugDT.Rows(0).Item("繳回款") & "") / totalMoney * 100, -2)
+            Per_13.InnerText = Format_Number(Val(BgtDT.Rows(0).Item("繳回款") & "") / totalMoney * 100, -2)
         Else
             Per_13.InnerText = 0
         End If
@@ -604,13 +604,13 @@ Partial Class ShowBudget1
     ''' Appends the rows of GetLastPlanCodeSQL with GetFlag 2 to DDLPlanName, using column 0 as
     ''' value and column 1 as text.
     ''' </summary>
-    Private Sub GetProviesPlan()
-        Dim DTX As DataTable, IdxY As Integer
-        DTX = ToolsFun.MsDbFun.GetDbTable(GetLastPlanCodeSQL(
+    Private Sub GetPreviousPlan()
+        Dim DT As DataTable, Idx As Integer
+        DT = ToolsFun.MsDbFun.GetDbTable(GetLastPlanCodeSQL(
                                           GetFlag:=2))
 
-        For IdxY = 0 To DTX.Rows.Count - 1
-            ToolsFun.WebDDListFun.AddItem(DDLPlanName.Items, DTX.Rows(IdxY).Item(0), DTX.Rows(IdxY).Item(1))
+        For Idx = 0 To DT.Rows.Count - 1
+            ToolsFun.WebDDListFun.AddItem(DDLPlanName.Items, DT.Rows(Idx).Item(0), DT.Rows(Idx).Item(1))
         Next
 
     End Sub
@@ -741,7 +741,7 @@ Partial Class ShowBudget1
     End Function
 
     Private Sub DDLPlanName_SelectedIndexChanged(sender As Object, e As EventArgs) Handles DDLPlanName.SelectedIndexChanged
-        Dim DfulYear As String
+        Dim DefDateStr As String
         If DDLPlanName.SelectedItem.Text = "<選擇其他計畫或用途科目>" Then
             Try
                 ' Dropping the trailing "%" leaves the plan value, with intDefYear put in front
@@ -757,27 +757,27 @@ Partial Class ShowBudget1
             Catch ex As Exception
 
             End Try
-            ' The plan list is reloaded for the department, then GetProviesPlan appends the plans
+            ' The plan list is reloaded for the department, then GetPreviousPlan appends the plans
             ' charged from earlier outlay years.
             SetItems(DDLPlanName, DB.DbSum.DAT.codPlanOutlayDT.GetAccPlanCodeDT(DDLBgtDep.SelectedValue, Nothing, Nothing, 1, Nothing, 0, Nothing, Nothing, Nothing, 2, False, ":", Nothing), "......", Nothing, True, False)
 
-            GetProviesPlan()
+            GetPreviousPlan()
 
 
         End If
-        DfulYear = (intDefYear + 1911) & "/" & Date.Today.Month & "/" &
+        DefDateStr = (intDefYear + 1911) & "/" & Date.Today.Month & "/" &
         IIf(Date.Today.Day > DateTime.DaysInMonth(intDefYear + 1911, Date.Today.Month), DateTime.DaysInMonth(intDefYear + 1911, Date.Today.Month), Date.Today.Day)
 
-        Dim PValue As String, PCode As String
+        Dim PYear As String, PCode As String
         If DDLPlanName.SelectedValue <> "" Then
             If DDLPlanName.SelectedValue.IndexOf(":") > 0 Then
-                PValue = DDLPlanName.SelectedValue.Split(":")(0)
+                PYear = DDLPlanName.SelectedValue.Split(":")(0)
                 PCode = DDLPlanName.SelectedValue.Split(":")(1)
             Else
                 PCode = DDLPlanName.SelectedValue
             End If
         Else
-            PValue = "0"
+            PYear = "0"
             PCode = ""
         End If
 
@@ -785,11 +785,11 @@ Partial Class ShowBudget1
         ' outlay list is not limited to one plan.
         If Not strPlanCode = "" Then
             SetItems(DDLOulName, GetDepPlanOutlayDT(" DISTINCT  LTRIM(STR(A.codCodeVer))+':'+A.oulOutlayCode as Code, " +
-                  "A.oulOutlayCode+ '   '+ A.oulOutlayName as Name ", PValue, DDLBgtDep.SelectedValue, PCode, Nothing, DfulYear,
+                  "A.oulOutlayCode+ '   '+ A.oulOutlayName as Name ", PYear, DDLBgtDep.SelectedValue, PCode, Nothing, DefDateStr,
                   Nothing, ":", True, Nothing, Nothing, Nothing, True), "......", Nothing, False, False) '用途科目
         Else
             SetItems(DDLOulName, GetDepPlanOutlayDT(" DISTINCT  LTRIM(STR(A.codCodeVer))+':'+A.oulOutlayCode as Code, " +
-                 "A.oulOutlayCode+ '   '+ A.oulOutlayName as Name ", 0, DDLBgtDep.SelectedValue, Nothing, Nothing, DfulYear,
+                 "A.oulOutlayCode+ '   '+ A.oulOutlayName as Name ", 0, DDLBgtDep.SelectedValue, Nothing, Nothing, DefDateStr,
                  Nothing, ":", True, Nothing, Nothing, Nothing, True), "......", Nothing, False, False) '用途科目
         End If
 
@@ -799,9 +799,9 @@ Partial Class ShowBudget1
     ''' end in every case.
     ''' </summary>
     Protected Sub Submit1_ServerClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles Submit1.ServerClick
-        Dim DfulYear As String
+        Dim DefDateStr As String
 
-        DfulYear = (intDefYear + 1911) & "/" & Date.Today.Month & "/" &
+        DefDateStr = (intDefYear + 1911) & "/" & Date.Today.Month & "/" &
         IIf(Date.Today.Day > DateTime.DaysInMonth(intDefYear + 1911, Date.Today.Month), DateTime.DaysInMonth(intDefYear + 1911, Date.Today.Month), Date.Today.Day)
 
         ' The FindIdx lines below select whatever values the fields hold after GetHaveBgtValV1
@@ -817,13 +817,13 @@ Partial Class ShowBudget1
             DDLBizName.SelectedIndex = FindIdx(DDLBizName.Items, strBizCode & "")
             DDLPlanName.SelectedIndex = FindIdx(DDLPlanName.Items, strPlanCode & "")
 
-            Dim intB As Integer = 0
-            Dim strB As String = ""
+            Dim intPlanYear As Integer = 0
+            Dim strPlan As String = ""
             If DDLPlanName.SelectedValue <> "" Then  '項下有不同的計畫時
                 Dim OulStr() As String = DDLPlanName.SelectedValue.Split(":")
                 If UBound(OulStr) = 1 Then
-                    intB = Val(OulStr(0))
-                    strB = OulStr(1)
+                    intPlanYear = Val(OulStr(0))
+                    strPlan = OulStr(1)
                 End If
             End If
 
@@ -831,11 +831,11 @@ Partial Class ShowBudget1
             ' selected plan.
             If sender Is Nothing Then
                 SetItems(DDLOulName, GetDepPlanOutlayDT(" DISTINCT  LTRIM(STR(A.codCodeVer))+':'+A.oulOutlayCode as Code, " +
-                      "A.oulOutlayCode+ '   '+ A.oulOutlayName as Name ", intB, DDLBgtDep.SelectedValue, strB, strOulCode, DfulYear,
+                      "A.oulOutlayCode+ '   '+ A.oulOutlayName as Name ", intPlanYear, DDLBgtDep.SelectedValue, strPlan, strOulCode, DefDateStr,
                       Nothing, ":", True, 2, Nothing, Nothing, True), "......", Nothing, True, False) '用途科目
             Else
                 SetItems(DDLOulName, GetDepPlanOutlayDT(" DISTINCT  LTRIM(STR(A.codCodeVer))+':'+A.oulOutlayCode as Code, " +
-                     "A.oulOutlayCode+ '   '+ A.oulOutlayName as Name ", intB, DDLBgtDep.SelectedValue, strB, Nothing, DfulYear,
+                     "A.oulOutlayCode+ '   '+ A.oulOutlayName as Name ", intPlanYear, DDLBgtDep.SelectedValue, strPlan, Nothing, DefDateStr,
                      Nothing, ":", True, 2, Nothing, Nothing, True), "......", Nothing, False, False) '用途科目
             End If
 
@@ -851,15 +851,15 @@ Partial Class ShowBudget1
     ''' department and re-adds the entry for choosing another plan.
     ''' </summary>
     Protected Sub DDLBgtDep_SelectedIndexChanged(sender As Object, e As EventArgs) Handles DDLBgtDep.SelectedIndexChanged
-        Dim DfulYear As String
+        Dim DefDateStr As String
 
-        DfulYear = (intDefYear + 1911) & "/" & Date.Today.Month & "/" &
+        DefDateStr = (intDefYear + 1911) & "/" & Date.Today.Month & "/" &
             IIf(Date.Today.Day > DateTime.DaysInMonth(intDefYear + 1911, Date.Today.Month), DateTime.DaysInMonth(intDefYear + 1911, Date.Today.Month), Date.Today.Day)
         SetItems(DDLPlanName, DB.DbSum.DAT.codPlanOutlayDT.GetAccPlanCodeDT(DDLBgtDep.SelectedValue, Nothing, Nothing, 1, Nothing, 0, Nothing, Nothing, Nothing, 2, False, ":", Nothing), "......", Nothing, False, False)
         DDLPlanName.Items.Add(New ListItem("<選擇其他計畫或用途科目>", strPlanCode + "%"))
-        SetItems(DDLBizName, GetDepBizDT(, strOulYear, , DDLBgtDep.SelectedValue, DfulYear), "......", Nothing, False, True) '事務名稱
+        SetItems(DDLBizName, GetDepBizDT(, strOulYear, , DDLBgtDep.SelectedValue, DefDateStr), "......", Nothing, False, True) '事務名稱
         SetItems(DDLOulName, GetDepPlanOutlayDT(" DISTINCT  LTRIM(STR(A.codCodeVer))+':'+A.oulOutlayCode as Code, " +
-                          "A.oulOutlayCode+ '   '+ A.oulOutlayName as Name ", strOulYear, DDLBgtDep.SelectedValue, strPlanCode, strOulCode, DfulYear,
+                          "A.oulOutlayCode+ '   '+ A.oulOutlayName as Name ", strOulYear, DDLBgtDep.SelectedValue, strPlanCode, strOulCode, DefDateStr,
                           Nothing, ":", True, Nothing, Nothing, Nothing, True), "......", Nothing, False, False) '用途科目
 
         If strOulCode.IndexOf(":") > 0 Then '原始(含年度)
