@@ -187,9 +187,9 @@ Partial Class ShowBudget1
             LastMonth = Date.Today.Month
         End If
 
-        BgtDT = GetBudgetDT(TBEDate.Text, Nothing, -1, -1, atoi(intDefYear),
+        BgtDT = GetBudgetDT(TBEDate.Text, Nothing, -1, -1, intDefYear,
                              IIf(DDLTeamName.SelectedValue = "", Nothing, DDLTeamName.SelectedValue),
-                             atoi(OulYear),
+                             OulYear,
                              DDLBgtSource.SelectedValue, DDLAccKind.SelectedValue,
                              DDLBgtDep.SelectedValue,
                              IIf(DDLWorkDep.SelectedValue = "", Nothing, DDLWorkDep.SelectedValue),
@@ -200,9 +200,9 @@ Partial Class ShowBudget1
         FieldStr = "    IsNull(SUM(CASE WHEN ISNULL(bgtKind,'0') NOT IN ('1','2') THEN bgtmMoney ELSE 0 END) ,0) AS 分配數  
 "
 
-        AllocDT = GetBudgetDT(TBEDate.Text, Nothing, LastMonth, -1, atoi(intDefYear),
+        AllocDT = GetBudgetDT(TBEDate.Text, Nothing, LastMonth, -1, intDefYear,
                               IIf(DDLTeamName.SelectedValue = "", Nothing, DDLTeamName.SelectedValue),
-                              atoi(OulYear),
+                              OulYear,
                               DDLBgtSource.SelectedValue, DDLAccKind.SelectedValue,
                               DDLBgtDep.SelectedValue,
                               IIf(DDLWorkDep.SelectedValue = "", Nothing, DDLWorkDep.SelectedValue),
@@ -236,9 +236,9 @@ Partial Class ShowBudget1
         SqlStr = ""
         Dim pm As New ToolsFun.DbClass.ParameterCollection
 
-        DB.LSBAct.DAT.ReportFun.GetPayGroupDT(Nothing, Nothing, Nothing, atoi(intDefYear),
+        DB.LSBAct.DAT.ReportFun.GetPayGroupDT(Nothing, Nothing, Nothing, intDefYear,
                          IIf(DDLTeamName.SelectedValue = "", Nothing, DDLTeamName.SelectedValue),
-                         atoi(OulYear),
+                         OulYear,
                          DDLBgtSource.SelectedValue, DDLAccKind.SelectedValue,
                          DDLBgtDep.SelectedValue,
                          IIf(DDLWorkDep.SelectedValue = "", Nothing, DDLWorkDep.SelectedValue),
@@ -288,11 +288,11 @@ Partial Class ShowBudget1
         '補經費增加
         AAmount = Val(BgtDT.Rows(0).Item("預備金或追加減預算金額") & "") - Val(BgtDT.Rows(0).Item("凍結數") & "") -
                 Val(BgtDT.Rows(0).Item("節約數") & "") - Val(BgtDT.Rows(0).Item("刪減數") & "")
-        Val_2.InnerText = Format_Number(Val(AAmount & ""), 0)
+        Val_2.InnerText = Format_Number(AAmount, 0)
         ' Per_2, Per_3, Per_15 and Per_4 are shares of 原預算, and 0 when 原預算 is 0. The cells from
         ' Per_5 on are shares of totalMoney.
         If Val(BgtDT.Rows(0).Item("原預算") & "") <> 0 Then
-            Per_2.InnerText = Format_Number(Val(AAmount & "") / Val(BgtDT.Rows(0).Item("原預算") & "") * 100,
+            Per_2.InnerText = Format_Number(AAmount / Val(BgtDT.Rows(0).Item("原預算") & "") * 100,
                                           -2)
         Else
             Per_2.InnerText = 0
@@ -464,9 +464,9 @@ Partial Class ShowBudget1
             End If
         End If
 
-        BgtDT = DB.LSBAct.DAT.ReportFun.GetPayGroupDT(Nothing, TBEDate.Text, Nothing, atoi(intDefYear),
+        BgtDT = DB.LSBAct.DAT.ReportFun.GetPayGroupDT(Nothing, TBEDate.Text, Nothing, intDefYear,
                          IIf(DDLTeamName.SelectedValue = "", Nothing, DDLTeamName.SelectedValue),
-                         atoi(OulYear),
+                         OulYear,
                          DDLBgtSource.SelectedValue, DDLAccKind.SelectedValue,
                          DDLBgtDep.SelectedValue,
                          IIf(DDLWorkDep.SelectedValue = "", Nothing, DDLWorkDep.SelectedValue),
@@ -542,8 +542,7 @@ Partial Class ShowBudget1
         End If
 
         '實支進度
-        Dim totalMoney2 = Val(BgtDT.Rows(0).Item("預算金額").Split(";")(0)) + Val(BgtDT.Rows(0).Item("預算金額").Split(";")(1)) + Val(BgtDT.Rows(0).Item("預算金額").Split(";")(2))
-        If totalMoney2 > 0 Then
+        If totalMoney > 0 Then
             AAmount = (Val(BgtDT.Rows(0).Item("實支數") & "") + Val(BgtDT.Rows(0).Item("暫付數") & "") + Val(BgtDT.Rows(0).Item("決標未執行數") & "")) / totalMoney
         Else
             AAmount = 0
@@ -807,8 +806,7 @@ Partial Class ShowBudget1
         ' The FindIdx lines below select whatever values the fields hold after GetHaveBgtValV1
         ' returns.
         If Me.CBBgt.Checked Then    'checkBox1 - 有經費科目
-            Dim mDefaultYear As Integer = intDefYear
-            GetHaveBgtValV1(Nothing, Nothing, -1, -1, mDefaultYear, Nothing, strOulYear, strBgtSource, strAccKind, strBgtDep, strWorkDep, strBizCode, strPlanCode, strOulCode, False)
+            GetHaveBgtValV1(Nothing, Nothing, -1, -1, intDefYear, Nothing, strOulYear, strBgtSource, strAccKind, strBgtDep, strWorkDep, strBizCode, strPlanCode, strOulCode, False)
 
             DDLWorkDep.SelectedIndex = FindIdx(DDLWorkDep.Items, strWorkDep & "")
             DDLBgtDep.SelectedIndex = FindIdx(DDLBgtDep.Items, strBgtDep & "")
