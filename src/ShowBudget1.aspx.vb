@@ -653,7 +653,7 @@ Partial Class ShowBudget1
             If LevelStr <> Nothing Then
                 If atoi(LevelStr) <> 0 Then
                     ' This text is added to the ON clause of the B join just opened, so here the
-                    ' level limit decides which child rows join. The copy at 1010 filters the
+                    ' level limit decides which child rows join. The WhereStr copy filters the
                     ' result.
                     SqlStr = SqlStr & " AND A.plnLevel >=" & atoi(LevelStr) & " "
                 Else
